@@ -71,7 +71,7 @@ Public Class frmMain
     End Sub
     Private Sub DoDispTitle()
 
-        Me.Text = C_TITLE_TCP & " Ver." & C_MyVer
+        Me.Text = C_TITLE_TCP & " Ver." & GC_VerNo
     End Sub
 
     Private Sub DoMSGErr00()
