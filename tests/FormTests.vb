@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' Jobs of the window, clicked on the shown default instance My.Forms.frmMain as the program
@@ -187,7 +186,6 @@ Public Class FormTests
         frm.lstClient.SelectedIndex = Items().FindIndex(Function(s) s.EndsWith(" SD"))
         Assert.Equal({"[SD]"}, Answering(Sub() DoubleClick()))
 
-        Open("[DEFAULT]", "RemoteURLRoot=127.0.0.1", "Interval=60")
         Click(frm.btnContStart)
         frm.lstClient.SelectedIndex = 0
         Assert.Empty(Answering(Sub() DoubleClick()))
