@@ -27,11 +27,11 @@ Module KSPFTP
     ''' </summary>
     Public Function KSPFTP_GetFile2(ByVal sSRCFullPath As String, ByVal sDESFullPath As String, ByVal sUSER As String, ByVal sPASS As String) As Integer
         Dim intRet As Integer = 0
+        Dim fs As IO.FileStream = Nothing
+        Dim ftpReq As FtpWebRequest = Nothing
         Try
             Dim bytBuf() As Byte
             Dim sLocalFile As String
-            Dim fs As IO.FileStream
-            Dim ftpReq As FtpWebRequest
             Dim ftpRes As FtpWebResponse
             Dim resStrm As IO.Stream
             Dim uriSrc As New Uri("ftp://" & sSRCFullPath)
@@ -69,17 +69,20 @@ Module KSPFTP
             ftpRes.Close()
         Catch ex As Exception
             intRet = -1
+            ' Abort closes the response stream and the connection without waiting for a reply.
+            If fs IsNot Nothing Then fs.Close()
+            If ftpReq IsNot Nothing Then ftpReq.Abort()
         End Try
         Return intRet
     End Function
 
     ''' <summary>
-    ''' No Try block, so any failure throws to the caller; when it does return, the value is always
+    ''' Any failure throws to the caller; when it does return, the value is always
     ''' 0. Uses fixed credentials rather than G_RemoteUSER and G_RemotePASS.
     ''' </summary>
     Public Function KSPFTP_PutFile(ByVal sIPorName As String, ByVal sDESName As String, ByVal sSRCFullPath As String) As Integer
         Dim bytBuf() As Byte
-        Dim fs As IO.FileStream
+        Dim fs As IO.FileStream = Nothing
         Dim ftpReq As FtpWebRequest
         Dim ftpRes As FtpWebResponse
         Dim reqStrm As IO.Stream
@@ -93,17 +96,24 @@ Module KSPFTP
         ftpReq.UseBinary = False
         ftpReq.UsePassive = False
         reqStrm = ftpReq.GetRequestStream()
-        fs = New IO.FileStream(sLocalFile, IO.FileMode.Open, IO.FileAccess.Read)
-        bytBuf = New Byte(1023) {}
-        Do
-            Dim intReadSize As Integer = fs.Read(bytBuf, 0, bytBuf.Length)
-            If intReadSize = 0 Then
-                Exit Do
-            End If
-            reqStrm.Write(bytBuf, 0, intReadSize)
-        Loop
-        fs.Close()
-        reqStrm.Close()
+        Try
+            fs = New IO.FileStream(sLocalFile, IO.FileMode.Open, IO.FileAccess.Read)
+            bytBuf = New Byte(1023) {}
+            Do
+                Dim intReadSize As Integer = fs.Read(bytBuf, 0, bytBuf.Length)
+                If intReadSize = 0 Then
+                    Exit Do
+                End If
+                reqStrm.Write(bytBuf, 0, intReadSize)
+            Loop
+            fs.Close()
+            reqStrm.Close()
+        Catch
+            ' Abort closes the request stream and the connection; the error still goes to the caller.
+            If fs IsNot Nothing Then fs.Close()
+            ftpReq.Abort()
+            Throw
+        End Try
         ' The request stream must be closed before GetResponse, because the server sends its final
         ' reply only after the data connection ends.
         ftpRes = CType(ftpReq.GetResponse(), FtpWebResponse)
@@ -133,7 +143,13 @@ Module KSPFTP
         ftpReq.ReadWriteTimeout = GC_FTP_RdWrTimeOut
         ftpRes = CType(ftpReq.GetResponse(), FtpWebResponse)
         sr = New IO.StreamReader(ftpRes.GetResponseStream())
-        sALL = sr.ReadToEnd()
+        Try
+            sALL = sr.ReadToEnd()
+        Catch
+            ' Abort closes the response stream and the connection; the error still goes to the caller.
+            ftpReq.Abort()
+            Throw
+        End Try
         ' The position is 1-based. DoGet1Line_byCRLF sets it to 99999 after the last line, which
         ' ends the loop.
         intLoc = 1

@@ -399,6 +399,10 @@ NEXT_ND00:
                 If iRC = 0 Then
                     'DownLoad
                     iRC = KSPFTP.KSPFTP_GetFile(G_RemoteURL, sNameOnly, sLocalFullPath, G_RemoteUSER, G_RemotePASS)
+                    If iRC <> 0 Then
+                        DoMSGErr02()
+                        Exit Sub
+                    End If
                 Else
                     DoMSGErr01()
                     Exit Sub

@@ -138,7 +138,51 @@ Public Class FormTests
         Assert.Equal({"正しいＵＲＬを指定してください。"}, Click(frm.btnDLCurSABUN))
         Assert.Null(Downloaded("sabun(-----CURRENT-----).csv"))
         G_REMOTEFILE_History = "System.csv"
+
+        ' A download that times out leaves the local file free for the next one.
+        frm.txtRemoteHost.Text = "127.0.0.1:" & StallingServer()
+        Assert.Equal({"DataLoggerLiteからファイルのダウンロードに失敗しました。"}, Click(frm.btnDLHistory))
+        frm.txtRemoteHost.Text = "127.0.0.1"
+        Assert.Empty(Click(frm.btnDLHistory))
+        Assert.Equal(Card("SD/History/System/System.csv"), Downloaded("System.csv"))
     End Sub
+
+    ''' <summary>
+    ''' An FTP server on a free loopback port that logs in, opens the data connection for RETR
+    ''' and then sends nothing, so the download times out. Returns the port.
+    ''' </summary>
+    Private Function StallingServer() As Integer
+        Dim lis As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        lis.Start()
+        Dim th As New Threading.Thread(
+            Sub()
+                Dim cli As Net.Sockets.TcpClient = lis.AcceptTcpClient()
+                Dim sr As New StreamReader(cli.GetStream())
+                Dim sw As New StreamWriter(cli.GetStream()) With {.AutoFlush = True, .NewLine = vbCrLf}
+                Dim data As Net.Sockets.TcpClient = Nothing
+                sw.WriteLine("220 ready")
+                Dim sCmd As String = sr.ReadLine()
+                Do While sCmd IsNot Nothing
+                    Select Case sCmd.Split(" "c)(0)
+                        Case "USER" : sw.WriteLine("331 password")
+                        Case "PASS" : sw.WriteLine("230 logged in")
+                        Case "PWD" : sw.WriteLine("257 ""/""")
+                        Case "RETR" : sw.WriteLine("150 sending")
+                        Case "PORT"
+                            Dim n() As String = sCmd.Substring(5).Split(","c)
+                            data = New Net.Sockets.TcpClient(String.Join(".", n, 0, 4), CInt(n(4)) * 256 + CInt(n(5)))
+                            sw.WriteLine("200 ok")
+                        Case Else : sw.WriteLine("200 ok")
+                    End Select
+                    sCmd = sr.ReadLine()
+                Loop
+                cli.Close()
+                data.Close()
+                lis.Stop()
+            End Sub) With {.IsBackground = True}
+        th.Start()
+        Return CType(lis.LocalEndpoint, Net.IPEndPoint).Port
+    End Function
 
     <Fact>
     Public Sub OneShotPingsAndFetchesTheCurrentFiles()
