@@ -31,11 +31,9 @@ Module KSPFTP
         Dim ftpReq As FtpWebRequest = Nothing
         Try
             Dim bytBuf() As Byte
-            Dim sLocalFile As String
             Dim ftpRes As FtpWebResponse
             Dim resStrm As IO.Stream
             Dim uriSrc As New Uri("ftp://" & sSRCFullPath)
-            sLocalFile = sDESFullPath
             ftpReq = CType(WebRequest.Create(uriSrc), FtpWebRequest)
             ftpReq.Credentials = New NetworkCredential(sUSER, sPASS)
             ftpReq.Method = WebRequestMethods.Ftp.DownloadFile
@@ -52,7 +50,7 @@ Module KSPFTP
             resStrm = ftpRes.GetResponseStream()
             ' FileMode.Create truncates an existing file. Because this runs after GetResponse, an
             ' earlier copy is replaced only once the server has accepted the request.
-            fs = New IO.FileStream(sLocalFile, IO.FileMode.Create, IO.FileAccess.Write)
+            fs = New IO.FileStream(sDESFullPath, IO.FileMode.Create, IO.FileAccess.Write)
             bytBuf = New Byte(1023) {}
             Do
                 ' Read returns 0 only at end of stream, which is the sole exit from this loop.
@@ -87,7 +85,6 @@ Module KSPFTP
         Dim ftpRes As FtpWebResponse
         Dim reqStrm As IO.Stream
         Dim uriDes As Uri
-        Dim sLocalFile As String = sSRCFullPath
         uriDes = New Uri("ftp://" & sIPorName & "/" & sDESName)
         ftpReq = CType(WebRequest.Create(uriDes), FtpWebRequest)
         ftpReq.Credentials = New NetworkCredential("username", "password")
@@ -97,7 +94,7 @@ Module KSPFTP
         ftpReq.UsePassive = False
         reqStrm = ftpReq.GetRequestStream()
         Try
-            fs = New IO.FileStream(sLocalFile, IO.FileMode.Open, IO.FileAccess.Read)
+            fs = New IO.FileStream(sSRCFullPath, IO.FileMode.Open, IO.FileAccess.Read)
             bytBuf = New Byte(1023) {}
             Do
                 Dim intReadSize As Integer = fs.Read(bytBuf, 0, bytBuf.Length)
@@ -172,13 +169,11 @@ Module KSPFTP
     Public Function KSPFTP_RenameFile(ByVal sIPorName As String, ByVal sNewName As String, ByVal sOldName As String) As Integer
         Dim ftpReq As FtpWebRequest
         Dim ftpRes As FtpWebResponse
-        Dim sRenameTo As String
         Dim uriOld As New Uri("ftp://" & sIPorName & "/" & sOldName)
-        sRenameTo = sNewName
         ftpReq = CType(WebRequest.Create(uriOld), FtpWebRequest)
         ftpReq.Credentials = New NetworkCredential("username", "password")
         ftpReq.Method = WebRequestMethods.Ftp.Rename
-        ftpReq.RenameTo = sRenameTo
+        ftpReq.RenameTo = sNewName
         ftpRes = CType(ftpReq.GetResponse(), FtpWebResponse)
         Console.WriteLine("{0}: {1}", ftpRes.StatusCode, ftpRes.StatusDescription)
         ftpRes.Close()
