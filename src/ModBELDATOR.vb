@@ -348,8 +348,8 @@ Module ModBELDATOR
         Return sRet
     End Function
 
-    Public Function DoRetHex2byByte(ByVal bbytesVal As Byte) As String
-        Dim sTmp As String = "00" & Hex(bbytesVal)
+    Public Function DoRetHex2byByte(ByVal bytVal As Byte) As String
+        Dim sTmp As String = "00" & Hex(bytVal)
         Return sTmp.Substring(sTmp.Length - 2, 2)
     End Function
 

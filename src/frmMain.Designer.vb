@@ -26,7 +26,7 @@ Partial Class frmMain
         Me.lstClient = New System.Windows.Forms.ListBox()
         Me.btnEnd = New System.Windows.Forms.Button()
         Me.btnContStart = New System.Windows.Forms.Button()
-        Me.lblHost = New System.Windows.Forms.Label()
+        Me.lblINTERVAL = New System.Windows.Forms.Label()
         Me.txtINTERVAL = New System.Windows.Forms.TextBox()
         Me.txtEventAuto = New System.Windows.Forms.TextBox()
         Me.tmrAuto = New System.Windows.Forms.Timer(Me.components)
@@ -100,15 +100,15 @@ Partial Class frmMain
         Me.btnContStart.Text = "Auto"
         Me.btnContStart.UseVisualStyleBackColor = False
         '
-        'lblHost
+        'lblINTERVAL
         '
-        Me.lblHost.AutoSize = True
-        Me.lblHost.ForeColor = System.Drawing.Color.White
-        Me.lblHost.Location = New System.Drawing.Point(345, 7)
-        Me.lblHost.Name = "lblHost"
-        Me.lblHost.Size = New System.Drawing.Size(69, 12)
-        Me.lblHost.TabIndex = 5
-        Me.lblHost.Text = "送信間隔(秒"
+        Me.lblINTERVAL.AutoSize = True
+        Me.lblINTERVAL.ForeColor = System.Drawing.Color.White
+        Me.lblINTERVAL.Location = New System.Drawing.Point(345, 7)
+        Me.lblINTERVAL.Name = "lblINTERVAL"
+        Me.lblINTERVAL.Size = New System.Drawing.Size(69, 12)
+        Me.lblINTERVAL.TabIndex = 5
+        Me.lblINTERVAL.Text = "送信間隔(秒"
         '
         'txtINTERVAL
         '
@@ -266,7 +266,7 @@ Partial Class frmMain
         Me.Controls.Add(Me.txtINTERVAL)
         Me.Controls.Add(Me.btnContStart)
         Me.Controls.Add(Me.btnEnd)
-        Me.Controls.Add(Me.lblHost)
+        Me.Controls.Add(Me.lblINTERVAL)
         Me.Controls.Add(Me.lstClient)
         Me.Controls.Add(Me.txtRemoteHost)
         Me.Controls.Add(Me.btnGetDir)
@@ -286,7 +286,7 @@ Partial Class frmMain
     Friend WithEvents lstClient As System.Windows.Forms.ListBox
     Friend WithEvents btnEnd As System.Windows.Forms.Button
     Friend WithEvents btnContStart As System.Windows.Forms.Button
-    Friend WithEvents lblHost As System.Windows.Forms.Label
+    Friend WithEvents lblINTERVAL As System.Windows.Forms.Label
     Friend WithEvents txtINTERVAL As System.Windows.Forms.TextBox
     Friend WithEvents txtEventAuto As System.Windows.Forms.TextBox
     Friend WithEvents tmrAuto As System.Windows.Forms.Timer

@@ -13,7 +13,7 @@ Public Class frmMain
 
     Dim Loc_FirstTime As Long
 
-    Private Const C_MINRCVLEN As Integer = 10
+    Private Const C_MININTERVAL As Integer = 10
 
     Dim G_ListenPortNo1 As Integer
 
@@ -64,9 +64,9 @@ Public Class frmMain
         txtINTERVAL.Text = G_Interval.ToString
     End Sub
     Private Sub DoDispTimeStamp()
-        Dim dtimLastModified As DateTime = System.DateTime.Now
+        Dim dtimNow As DateTime = System.DateTime.Now
         Dim sALL As String
-        sALL = dtimLastModified.ToString("yyyy/MM/dd HH:mm:ss ")
+        sALL = dtimNow.ToString("yyyy/MM/dd HH:mm:ss ")
         DoDisp1(sALL)
     End Sub
     Private Sub DoDispTitle()
@@ -107,15 +107,15 @@ Public Class frmMain
 
         ' Disabled during the toggle so a second click cannot interleave.
         btnContStart.Enabled = False
-        Dim lngINTERVAL As Integer
-        lngINTERVAL = Val(txtINTERVAL.Text.Trim)
+        Dim intINTERVAL As Integer
+        intINTERVAL = Val(txtINTERVAL.Text.Trim)
         ' Val returns 0 for empty or non-numeric text, so that text also ends up at the 10-second
         ' floor. For example, "5" or "abc" becomes 10.
-        If lngINTERVAL < C_MINRCVLEN Then
-            lngINTERVAL = C_MINRCVLEN
-            txtINTERVAL.Text = lngINTERVAL.ToString
+        If intINTERVAL < C_MININTERVAL Then
+            intINTERVAL = C_MININTERVAL
+            txtINTERVAL.Text = intINTERVAL.ToString
         End If
-        Loc_ClientInterval = lngINTERVAL
+        Loc_ClientInterval = intINTERVAL
 
         ' The button caption is the mode state. "Auto" means the timer is stopped and this click
         ' starts it.
@@ -224,13 +224,13 @@ NEXT_ND00:
         iRC = KSPPing.KSPPing2(ipaddress)
 
 
-        Dim dtimLastModified As DateTime = System.DateTime.Now
+        Dim dtimNow As DateTime = System.DateTime.Now
 
 
         Dim sResult As String = ""
 
         Dim sALL As String
-        sALL = dtimLastModified.ToString("yyyy/MM/dd HH:mm:ss ")
+        sALL = dtimNow.ToString("yyyy/MM/dd HH:mm:ss ")
 
         If iRC = 0 Then
             G_PingResult = 0
@@ -383,16 +383,16 @@ NEXT_ND00:
         txtMSG.Text = sSELECTED
 
 
-        Dim iTEMINAL, iRC As Integer
-        iTEMINAL = 0
+        Dim iTYPE, iRC As Integer
+        iTYPE = 0
 
         Dim sRemoteFullPath, sNameOnly, sLocalFullPath As String
 
-        sNameOnly = DoRetFileNameOnly(iTEMINAL, sSELECTED)
+        sNameOnly = DoRetFileNameOnly(iTYPE, sSELECTED)
         sLocalFullPath = DoRetFTPLocalFullPath(sNameOnly)
 
         ' Only case 0 downloads. The other cases just show the name.
-        Select Case iTEMINAL
+        Select Case iTYPE
             Case 0
                 '.Cascade Make Dir
                 iRC = KSPDoMakeCascadeDir2MakeFile2(sLocalFullPath)
@@ -484,8 +484,8 @@ NEXT_ND00:
 
     End Sub
     Public Sub DoDispStatus(ByVal sMsg As String)
-        Dim dtimLastModified As DateTime = System.DateTime.Now
-        ToolStripStatusMessage.Text = dtimLastModified.ToString("yyyy/MM/dd HH:mm:ss: ") & sMsg
+        Dim dtimNow As DateTime = System.DateTime.Now
+        ToolStripStatusMessage.Text = dtimNow.ToString("yyyy/MM/dd HH:mm:ss: ") & sMsg
     End Sub
     Public Sub DoDisp1WithLineFeed(str As String)
         Call DoDisp1(str)
